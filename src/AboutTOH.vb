@@ -1,0 +1,10 @@
+Public Class AboutTOH
+
+    Private Sub AboutTOH_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        lblTitle.Text = My.Application.Info.Title
+        lblVersion.Text = "Version " & My.Application.Info.Version.ToString
+
+    End Sub
+
+End Class
