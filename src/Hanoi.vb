@@ -264,6 +264,7 @@ Public Class Hanoi
         Try
 
             '**************************************************
+            If Not IsNothing(m_bmpDrawingSurface) Then m_bmpDrawingSurface.Dispose()
             m_bmpDrawingSurface = New Bitmap(ClientRectangle.Width, ClientRectangle.Height, Imaging.PixelFormat.Format32bppPArgb)
 
             Dim g As Graphics = Graphics.FromImage(m_bmpDrawingSurface)
@@ -279,6 +280,7 @@ Public Class Hanoi
                 End With
             Next
 
+            g.Dispose()
             g = CreateGraphics()
             g.DrawImageUnscaled(m_bmpDrawingSurface, 0, 0)
             g.Dispose()
@@ -488,6 +490,7 @@ Public Class Hanoi
 
 
                     '******************************************************************
+                    g.Dispose()
                     g = CreateGraphics()
                     g.DrawImageUnscaled(m_bmpDrawingSurface, 0, 0)
                     g.Dispose()

@@ -113,10 +113,10 @@ Public Class clsDisk
     Public Sub EraseDisk(ByVal gDisk As Graphics)
 
         With gDisk
-            .FillPie(New SolidBrush(SystemColors.Control), CenterX - SemiMajorAxis, CenterY + DiskHeight - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
-            .FillRectangle(New SolidBrush(SystemColors.Control), CenterX - SemiMajorAxis, CenterY, 2 * SemiMajorAxis, DiskHeight)
-            .FillPie(New SolidBrush(SystemColors.Control), CenterX - SemiMajorAxis, CenterY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
-            .DrawEllipse(New Pen(SystemColors.Control), CenterX - SemiMajorAxis, CenterY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis)
+            .FillPie(SystemBrushes.Control, CenterX - SemiMajorAxis, CenterY + DiskHeight - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
+            .FillRectangle(SystemBrushes.Control, CenterX - SemiMajorAxis, CenterY, 2 * SemiMajorAxis, DiskHeight)
+            .FillPie(SystemBrushes.Control, CenterX - SemiMajorAxis, CenterY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
+            .DrawEllipse(SystemPens.Control, CenterX - SemiMajorAxis, CenterY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis)
         End With
     End Sub
 

@@ -122,9 +122,10 @@ Public Class clsPeg
 
         With gPeg
             .DrawEllipse(RimColor, PegCenterX - CInt(PegWidth / 2), PegCenterBottomY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis)
-            .FillPie(New SolidBrush(SystemColors.Control), PegCenterX - CInt(PegWidth / 2), PegCenterBottomY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
-            .FillRectangle(New SolidBrush(SystemColors.Control), PegCenterX - CInt(PegWidth / 2), PegCenterTopY, PegWidth, PegCenterBottomY - PegCenterTopY)
-            .FillPie(New SolidBrush(SystemColors.Control), PegCenterX - CInt(PegWidth / 2), PegCenterTopY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
+            .FillPie(SystemBrushes.Control, PegCenterX - CInt(PegWidth / 2), PegCenterBottomY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
+            .FillRectangle(SystemBrushes.Control, PegCenterX - CInt(PegWidth / 2), PegCenterTopY, PegWidth, PegCenterBottomY - PegCenterTopY)
+            .FillPie(SystemBrushes.Control, PegCenterX - CInt(PegWidth / 2), PegCenterTopY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
+            RimColor.Dispose()
             RimColor = New Pen(SystemColors.Control, 1)
             .DrawEllipse(RimColor, PegCenterX - CInt(PegWidth / 2), PegCenterTopY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis)
         End With
@@ -149,6 +150,7 @@ Public Class clsPeg
             .FillPie(PegColor, PegCenterX - CInt(PegWidth / 2), PegCenterBottomY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
             .FillRectangle(PegColor, PegCenterX - CInt(PegWidth / 2), PegCenterTopY, PegWidth + 1, PegCenterBottomY - PegCenterTopY)
             .FillPie(PegTopColor, PegCenterX - CInt(PegWidth / 2), PegCenterTopY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
+            RimColor.Dispose()
             RimColor = New Pen(Color.Black, 1)
             .DrawEllipse(m_sdpRimColor, PegCenterX - CInt(PegWidth / 2), PegCenterTopY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis)
         End With

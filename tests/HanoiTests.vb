@@ -221,8 +221,11 @@ Public Class HanoiTests
         WithForm(Sub(f)
                      Dim bottom As clsDisk = Peg(f, 0).m_lodPeg(0)
                      Dim diskA As Integer = bottom.SemiMajorAxis, diskB As Integer = bottom.SemiMinorAxis
+                     Dim surface = CType(Field(f, "m_bmpDrawingSurface"), Bitmap)
                      Raise(f, "OnMouseDown", MouseButtons.Left, 200, 200)
                      Raise(f, "OnMouseMove", MouseButtons.Left, 190, 190)
+                     ' Each redraw makes a new bitmap and releases the one it replaces.
+                     Assert.Throws(Of ArgumentException)(Function() surface.Width)
                      Assert.Equal(diskA - 1, bottom.SemiMajorAxis)
                      Assert.Equal(diskB + 1, bottom.SemiMinorAxis)
 
