@@ -24,7 +24,7 @@ Public Class clsPeg
             Return 2 * m_intSemiMajorAxis
         End Get
         Set(ByVal value As Integer)
-            m_intSemiMajorAxis = 2 * value
+            m_intSemiMajorAxis = value \ 2
         End Set
     End Property
 
@@ -123,7 +123,7 @@ Public Class clsPeg
         With gPeg
             .DrawEllipse(RimColor, PegCenterX - CInt(PegWidth / 2), PegCenterBottomY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis)
             .FillPie(SystemBrushes.Control, PegCenterX - CInt(PegWidth / 2), PegCenterBottomY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
-            .FillRectangle(SystemBrushes.Control, PegCenterX - CInt(PegWidth / 2), PegCenterTopY, PegWidth, PegCenterBottomY - PegCenterTopY)
+            .FillRectangle(SystemBrushes.Control, PegCenterX - CInt(PegWidth / 2), PegCenterTopY, PegWidth + 1, PegCenterBottomY - PegCenterTopY)
             .FillPie(SystemBrushes.Control, PegCenterX - CInt(PegWidth / 2), PegCenterTopY - SemiMinorAxis, 2 * SemiMajorAxis, 2 * SemiMinorAxis, 0, 360)
             RimColor.Dispose()
             RimColor = New Pen(SystemColors.Control, 1)
