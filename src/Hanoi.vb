@@ -502,10 +502,10 @@ Public Class Hanoi
                 End Try
             End If
 
-            m_blnMoveADisk = False
-
             m_pPegs(bytDestination).m_lodPeg.Add(dDisk)
             dDisk.Peg = bytDestination
+
+            m_blnMoveADisk = False
 
             m_sngMoves += 1
             ' Invoke blocks this worker until the UI thread has updated the title, since controls
