@@ -365,8 +365,8 @@ Public Class Hanoi
         'Two lines below are here because if SoundPlay pauses this procedure,
         'a disk may still appear not to have reached its destination before
         'the thread is terminated.  These lines ensure it at least gets
-        'tallied as having been moved.
-        m_sngMoves = m_sngTotalMoves
+        'tallied as having been moved.  A stopped run keeps its own tally.
+        If Not m_blnCancel Then m_sngMoves = m_sngTotalMoves
         Invoke(rpDelegate)
         thdMove.Abort()
 
