@@ -163,10 +163,6 @@ Public Class HanoiTests
     End Sub
 
     ''' <summary>
-    ''' The program plays BaseDirectory &amp; "Click2.wav", and the test host's base directory lacks the
-    ''' trailing separator that the program's own has, so the run goes in a domain based like the program.
-    ''' </summary>
-    ''' <summary>
     ''' The program plays Click2.wav from its own folder, where a missing file kills it at the first move.
     ''' The test host swallows that failure, so the file is looked for beside the program here.
     ''' </summary>
