@@ -333,8 +333,10 @@ Public Class Hanoi
             m_sngTotalMoves = CSng(2 ^ Convert.ToDouble(nudDisks.Value) - 1)
             m_sngMoves = 0
             ' A new thread per run. btnContinue is enabled only after this, so thdMove is set
-            ' whenever btnContinue_Click reads IsAlive.
-            thdMove = New System.Threading.Thread(AddressOf PreMove)
+            ' whenever btnContinue_Click reads IsAlive. It runs in the background, so closing the
+            ' window after Stop ends it with the program instead of leaving it to Invoke on the
+            ' closed form.
+            thdMove = New System.Threading.Thread(AddressOf PreMove) With {.IsBackground = True}
             btnContinue.Enabled = True
             thdMove.Start()
 
