@@ -23,7 +23,7 @@ Public Class Hanoi
     Dim m_blnMoveADisk As Boolean = False
     Dim m_bmpDrawingSurface As Bitmap
     Dim m_dblSecPerMove As Double
-    Dim m_decDelay As Decimal             '# of milliseconds to pause between moves
+    Dim m_decDelay As Decimal             '# of seconds to pause between moves
     Dim m_sngTotalMoves As Single             '# of moves necessary to reach goal
     Dim m_sngMoves As Single                  '# of moves made thus far
     Dim m_blnSound As Boolean = False
@@ -439,7 +439,7 @@ Public Class Hanoi
             ' nudDelay is in seconds, so it is scaled to milliseconds here: 0.2 becomes
             ' Sleep(200). In step mode there is no pause, since each move waits for a click
             ' instead.
-            If Not m_blnStep Then System.Threading.Thread.Sleep(Convert.ToInt32(Int(CDec(m_decDelay) * 1000)))
+            If Not m_blnStep Then System.Threading.Thread.Sleep(Convert.ToInt32(Int(m_decDelay * 1000)))
 
             If m_blnCancel Then Exit Sub
 
